@@ -12,6 +12,11 @@ Public Class frmManualActivation
     ''' they were, so the handler can receive the enum's default value and a Nothing license.
     ''' </summary>
     Private Sub frmManualActivation_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        ' Under Mono, cmdOk's DialogResult closes the dialog before cmdOk_Click has run.
+        If Me.DialogResult = DialogResult.OK Then
+            m_response = MsgBoxResult.Ok
+            m_license = Trim(txtLicense.Text)
+        End If
         RaiseEvent Response(m_response, m_license)
     End Sub
 

@@ -1,0 +1,134 @@
+' Trial licensing and activation, against the licensing-service stand-in (which refuses every
+' trial and activation) started by the test command.
+Public Class LicensingTests
+    Private Const Section As String = "SampleAddIn"
+    Private Const AddInId As Integer = 1
+
+    <Fact>
+    Public Sub EncryptThenDecryptGivesTheTextBack()
+        Dim c As New CEncryption With {.Section = "Tests"}
+        Dim encrypted As String = Nothing
+        Ui.Run(Sub() encrypted = c.Encrypt("01:1:12/1/2026"))
+        Assert.NotEqual("01:1:12/1/2026", encrypted)
+        Assert.Equal("01:1:12/1/2026", c.Decrypt(encrypted))
+    End Sub
+
+    <Fact>
+    Public Sub DecryptReadsX64AndD3STexts()
+        Dim c As New CEncryption With {.Section = "Tests"}
+        Dim base64 = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("abc:Valid"))
+        Assert.Equal("abc:Valid", c.Decrypt("X64" & base64))
+        Dim d3s As String = Nothing
+        Ui.Run(Sub() d3s = c.Decrypt("D3S" & base64))
+        Assert.Equal("abc:Valid", d3s)
+    End Sub
+
+    <Fact>
+    Public Sub TheRunningServiceIsAvailable()
+        Assert.True(IsWebServiceAvailable())
+    End Sub
+
+    <Fact>
+    Public Sub AFingerprintChangesWithTheAddInId()
+        Dim key As New CKey
+        Dim first As String = Nothing, second As String = Nothing
+        Ui.Run(Sub()
+                   first = key.GetClientUniqueId(1)
+                   second = key.GetClientUniqueId(2)
+               End Sub)
+        Dim c As New CEncryption With {.Section = "CKey"}
+        Assert.EndsWith(":011", c.Decrypt(first))
+        Assert.EndsWith(":012", c.Decrypt(second))
+        Assert.Equal(c.Decrypt(first).Substring(0, c.Decrypt(first).Length - 1), c.Decrypt(second).Substring(0, c.Decrypt(second).Length - 1))
+    End Sub
+
+    <Fact>
+    Public Sub ANewAddInWhoseTrialIsRefusedIsInTrialModeWithNoDaysLeft()
+        Dim activation As CActivation = Nothing
+        Ui.Run(Sub() activation = New CActivation(Section, AddInId))
+        Assert.True(activation.IsInTrialMode())
+        Assert.Equal(0, activation.DaysLeftInTrial())
+    End Sub
+
+    <Fact>
+    Public Sub TheTrialFormLoadsItsStringsAndDays()
+        Dim form = NewTrialForm(New RecordingEngine)
+        Dim messages = Ui.Run(Sub() form.ShowDialog(), form, Sub() form.Close())
+        Assert.Equal("Trial Mode Detected - Sample Add-In", form.Text)
+        Assert.Equal("You have", form.lblDaysLeft1.Text)
+        Assert.Equal("0", form.lblDaysLeft.Text)
+        Assert.StartsWith("Our add-ins for Outlook are not free.", form.lblTrialMode.Text)
+        ' Closing at 0 days in trial mode tells that the trial has expired.
+        Assert.Contains("Your trial has expired.  Please buy the add-in to keep using it.", messages)
+    End Sub
+
+    <Fact>
+    Public Sub ContinueTrialSendsTheTrialNoticeOnce()
+        Ui.ForgetSetting("SelleVik", "SentAlready")
+        Dim engine As New RecordingEngine
+        For i = 1 To 2
+            Dim form = NewTrialForm(engine)
+            Ui.Run(Sub() form.ShowDialog(), form, Sub() form.cmdContinueTrial.PerformClick())
+        Next
+        Dim notice = Assert.Single(engine.Sent)
+        Assert.StartsWith("OutlookCommand: 9True; Trials@vendor.example; Trial Started: Sample Add-In; ", notice)
+        Assert.EndsWith("Add-In: Sample Add-In" & vbCrLf & vbCrLf & "Thank you,", notice)
+    End Sub
+
+    <Fact>
+    Public Sub ActivateRefusesAnEmptyOrderIdAndReportsARefusedActivation()
+        Dim form As New frmActivate With {.friendlyName = "Sample Add-In", .Section = Section, .AddInId = AddInId, .Engine = New RecordingEngine}
+        Dim stillOpen As Boolean
+        Dim messages = Ui.Run(Sub() form.ShowDialog(), form,
+                              Sub()
+                                  form.cmdActivate.PerformClick()
+                                  form.txtOrderId.Text = "ORD-1"
+                                  form.cmdActivate.PerformClick()
+                                  stillOpen = form.Visible
+                                  form.Close()
+                              End Sub)
+        Assert.Equal("Please enter the order id of your purchase.", messages.First())
+        Assert.Equal("Sample Add-In was not activated.", messages.Last())
+        Assert.True(stillOpen)
+    End Sub
+
+    <Fact>
+    Public Sub ManualActivationReturnsTheLicenseOnOkAndNothingOnCancel()
+        Dim form = NewManualForm(New RecordingEngine)
+        Dim carried As String = Nothing
+        AddHandler form.Response, Sub(response, returned) carried = returned
+        Dim license As String = Nothing
+        Ui.Run(Sub() license = form.ShowIt(True), form,
+               Sub()
+                   form.txtLicense.Text = " LIC-1 "
+                   form.cmdOk.PerformClick()
+               End Sub)
+        Assert.Equal(" LIC-1 ", license)
+        Assert.Equal("LIC-1", carried)
+
+        form = NewManualForm(New RecordingEngine)
+        Dim cancelForm = form
+        Ui.Run(Sub() license = cancelForm.ShowIt(True), cancelForm, Sub() cancelForm.cmdCancel.PerformClick())
+        Assert.Equal("", license)
+    End Sub
+
+    <Fact>
+    Public Sub ManualActivationAsksTheEngineForTheLicenseByEmail()
+        Dim engine As New RecordingEngine
+        Dim form = NewManualForm(engine)
+        Ui.Run(Sub() form.ShowIt(True), form,
+               Sub()
+                   form.cmdLicenseFromEmail.PerformClick()
+                   form.cmdCancel.PerformClick()
+               End Sub)
+        Assert.Equal("OutlookCommand: 8engine; 9;keyadmin@activation.example;Trial Activation Requested;<trialCode>CODE-1</trialCode>", Assert.Single(engine.Sent))
+    End Sub
+
+    Private Shared Function NewTrialForm(engine As RecordingEngine) As frmTrialMode
+        Return New frmTrialMode With {.Section = Section, .AddInId = AddInId, .friendlyName = "Sample Add-In", .AppTitle = "Tests", .Engine = engine}
+    End Function
+
+    Private Shared Function NewManualForm(engine As RecordingEngine) As frmManualActivation
+        Return New frmManualActivation With {.friendlyName = "Sample Add-In", .Key = "CODE-1", .TrialActivationWanted = True, .Engine = engine}
+    End Function
+End Class

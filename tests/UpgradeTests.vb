@@ -1,0 +1,81 @@
+' Upgrade checks, downloads and the installer, against the catalogue of the licensing-service
+' stand-in (SampleAddIn 2.1.0, OtherAddIn 1.0.0).
+Public Class UpgradeTests
+    Public Sub New()
+        Ui.ForgetSetting("SelleVik", "UpgradeFailures")
+    End Sub
+
+    <Fact>
+    Public Sub AnOlderVersionFindsTheCataloguesUpgradeAndItsLocation()
+        Dim upgrade As New CUpgrade
+        Assert.Equal("Yes", upgrade.IsUpgradeAvailable("SampleAddIn", "1.0.0"))
+        Assert.Equal("2.1.0", upgrade.IsUpgradeAvailable("SampleAddIn", "1.0.0", True))
+        Assert.Equal("UpgradeAvailable=Yes;Version=2.1.0", upgrade.IsNewUpgradeAvailableEx("SampleAddIn", "1.0.0"))
+        Assert.Equal("http://localhost:8080/Downloads/SampleAddIn-Setup.msi", upgrade.UpgradeLocation("SampleAddIn", "16.0"))
+    End Sub
+
+    <Fact>
+    Public Sub AVersionThatIsNotOlderHasNoUpgrade()
+        Dim upgrade As New CUpgrade
+        Assert.Equal("No", upgrade.IsUpgradeAvailable("SampleAddIn", "2.1.0"))
+        Assert.Equal("UpgradeAvailable=No", upgrade.IsNewUpgradeAvailableEx("SampleAddIn", "3.0.0"))
+        Assert.Equal("", upgrade.UpgradeLocation("UnknownAddIn", "16.0"))
+    End Sub
+
+    <Fact>
+    Public Sub AnUpgradeThatFailedBeforeIsNotOfferedAgain()
+        Dim failures As New CUpgradeFailures
+        failures.Add("OtherAddIn:1.0.0")
+        Assert.True(New CUpgradeFailures().UpgradeFailed("OtherAddIn:1.0.0"))
+        Assert.False(New CUpgradeFailures().UpgradeFailed("OtherAddIn:1.0.1"))
+        Assert.Equal("No", New CUpgrade().IsUpgradeAvailable("OtherAddIn", "0.9.0"))
+        Assert.Equal("1.0.0", New CUpgrade().IsUpgradeAvailable("OtherAddIn", "0.9.0", True))
+    End Sub
+
+    <Fact>
+    Public Sub PathParsingSplitsFolderAndFileName()
+        Dim upgrade As New CUpgrade
+        Dim folder As String = Nothing, name As String = Nothing
+        upgrade.PathParsing("/opt/add-in/UpgradeInstaller.exe", folder, name)
+        Assert.Equal({"/opt/add-in/", "UpgradeInstaller.exe"}, {folder, name})
+        upgrade.PathParsing("C:\Add-in\Setup.msi", folder, name)
+        Assert.Equal({"C:\Add-in\", "Setup.msi"}, {folder, name})
+        upgrade.PathParsing("Setup.msi", folder, name)
+        Assert.Equal({"", "Setup.msi"}, {folder, name})
+    End Sub
+
+    <Fact>
+    Public Sub ADownloadJobShowsProgressToCompletion()
+        Dim target = IO.Path.Combine(IO.Path.GetTempPath(), "SolmeMex-download.msi")
+        IO.File.Delete(target)
+        Dim job = Microsoft.Net.BITS.BackgroundCopyManager.CreateJob("SampleAddIn-Setup.msi")
+        job.Files.Add("http://localhost:8080/Downloads/SampleAddIn-Setup.msi", target)
+        Dim form As New frmDownloadProgress With {.DownloadJob = job, .DownloadLocation = target, .Engine = New RecordingEngine}
+        Dim label As String = Nothing
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   If form.btnInstall.Enabled Then
+                                       label = form.lblDownloadProgress.Text
+                                       form.Close()
+                                   End If
+                               End Sub
+        timer.Start()
+        Ui.Run(Sub() form.ShowDialog())
+        timer.Dispose()
+        Assert.Equal("Download complete.  Click Install to continue...", label)
+        Assert.Equal(form.ProgressBar1.Maximum, form.ProgressBar1.Value)
+        Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Downloads", "SampleAddIn-Setup.msi")), IO.File.ReadAllBytes(target))
+    End Sub
+
+    <Fact>
+    Public Sub InstallUpdateDownloadsTheAddInAndStartsTheInstaller()
+        Dim engine As New RecordingEngine
+        Dim addIn = ElnetoShared.CYSUtil.YSUtil_GetAppDataFolder() & "SampleAddIn-Setup.msi"
+        IO.File.Delete(addIn)
+        Dim messages = Ui.Run(Sub() Call New CUpgrade().InstallUpdate(engine, "http://localhost:8080/Downloads/SampleAddIn-Setup.msi"))
+        Assert.True(IO.File.Exists(addIn))
+        Assert.Equal("OutlookCommand: 8engine; ExitOutlook", Assert.Single(engine.Sent))
+        ' The only box is the one that asks to install; a failed start would show more.
+        Assert.StartsWith("A new version of the add-in has been downloaded", Assert.Single(messages))
+    End Sub
+End Class
