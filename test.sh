@@ -8,4 +8,4 @@ mono bin/LicensingService.exe 8080 > bin/LicensingService.log 2>&1 &
 service=$!
 trap 'kill $service' EXIT
 sleep 1
-xvfb-run -a mono bin/xunit.console.exe bin/SolmeMex.Tests.dll -noappdomain -parallel none
+timeout 1200 xvfb-run -a mono bin/xunit.console.exe bin/SolmeMex.Tests.dll -noappdomain -parallel none

@@ -7,39 +7,39 @@ Public Class LicensingTests
     <Fact>
     Public Sub EncryptThenDecryptGivesTheTextBack()
         Dim c As New CEncryption With {.Section = "Tests"}
-        Dim encrypted As String = Nothing
-        Ui.Run(Sub() encrypted = c.Encrypt("01:1:12/1/2026"))
-        Assert.NotEqual("01:1:12/1/2026", encrypted)
-        Assert.Equal("01:1:12/1/2026", c.Decrypt(encrypted))
+        Ui.Run(Sub()
+                   Dim encrypted = c.Encrypt("01:1:12/1/2026")
+                   Assert.NotEqual("01:1:12/1/2026", encrypted)
+                   Assert.Equal("01:1:12/1/2026", c.Decrypt(encrypted))
+               End Sub)
     End Sub
 
     <Fact>
     Public Sub DecryptReadsX64AndD3STexts()
         Dim c As New CEncryption With {.Section = "Tests"}
         Dim base64 = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("abc:Valid"))
-        Assert.Equal("abc:Valid", c.Decrypt("X64" & base64))
-        Dim d3s As String = Nothing
-        Ui.Run(Sub() d3s = c.Decrypt("D3S" & base64))
-        Assert.Equal("abc:Valid", d3s)
+        ' X64 text reads at once; D3S text ends, under Mono, in the same fallback after an error box.
+        Assert.Empty(Ui.Run(Sub() Assert.Equal("abc:Valid", c.Decrypt("X64" & base64))))
+        Ui.Run(Sub() Assert.Equal("abc:Valid", c.Decrypt("D3S" & base64)))
     End Sub
 
     <Fact>
     Public Sub TheRunningServiceIsAvailable()
-        Assert.True(IsWebServiceAvailable())
+        Ui.Run(Sub() Assert.True(IsWebServiceAvailable()))
+        ' No proxy is set here, so the system proxy's probe is the one that answers.
+        Assert.True(UseSystemProxy())
     End Sub
 
     <Fact>
     Public Sub AFingerprintChangesWithTheAddInId()
         Dim key As New CKey
-        Dim first As String = Nothing, second As String = Nothing
-        Ui.Run(Sub()
-                   first = key.GetClientUniqueId(1)
-                   second = key.GetClientUniqueId(2)
-               End Sub)
         Dim c As New CEncryption With {.Section = "CKey"}
-        Assert.EndsWith(":011", c.Decrypt(first))
-        Assert.EndsWith(":012", c.Decrypt(second))
-        Assert.Equal(c.Decrypt(first).Substring(0, c.Decrypt(first).Length - 1), c.Decrypt(second).Substring(0, c.Decrypt(second).Length - 1))
+        Ui.Run(Sub()
+                   Dim first = c.Decrypt(key.GetClientUniqueId(1))
+                   Dim second = c.Decrypt(key.GetClientUniqueId(2))
+                   Assert.EndsWith(":011", first)
+                   Assert.Equal(first.Remove(first.Length - 1) & "2", second)
+               End Sub)
     End Sub
 
     <Fact>

@@ -15,16 +15,19 @@ End Class
 Friend Module Ui
     ''' <summary>
     ''' Runs action while a WinForms timer (it ticks inside modal loops) answers every message box
-    ''' with OK, recording its text; drive runs once form has been shown. Returns the texts of the
-    ''' boxes answered.
+    ''' with OK, recording its text; drive runs once form has been shown. After 30 s it closes every
+    ''' form. Returns the texts of the boxes answered.
     ''' </summary>
     Public Function Run(action As Action, Optional form As Form = Nothing, Optional drive As Action = Nothing) As List(Of String)
         Dim messages As New List(Of String)
         Dim seen As New HashSet(Of Form)
         Dim timer As New Timer With {.Interval = 50}
+        Dim deadline = Now.AddSeconds(30)
         AddHandler timer.Tick,
             Sub()
                 For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+                    ' A job that never ends its dialog fails the test instead of hanging it.
+                    If Now > deadline Then f.Close()
                     If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso seen.Add(f) Then
                         messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                         f.DialogResult = DialogResult.OK

@@ -7,29 +7,35 @@ Public Class UpgradeTests
 
     <Fact>
     Public Sub AnOlderVersionFindsTheCataloguesUpgradeAndItsLocation()
-        Dim upgrade As New CUpgrade
-        Assert.Equal("Yes", upgrade.IsUpgradeAvailable("SampleAddIn", "1.0.0"))
-        Assert.Equal("2.1.0", upgrade.IsUpgradeAvailable("SampleAddIn", "1.0.0", True))
-        Assert.Equal("UpgradeAvailable=Yes;Version=2.1.0", upgrade.IsNewUpgradeAvailableEx("SampleAddIn", "1.0.0"))
-        Assert.Equal("http://localhost:8080/Downloads/SampleAddIn-Setup.msi", upgrade.UpgradeLocation("SampleAddIn", "16.0"))
+        Ui.Run(Sub()
+                   Dim upgrade As New CUpgrade
+                   Assert.Equal("Yes", upgrade.IsUpgradeAvailable("SampleAddIn", "1.0.0"))
+                   Assert.Equal("2.1.0", upgrade.IsUpgradeAvailable("SampleAddIn", "1.0.0", True))
+                   Assert.Equal("UpgradeAvailable=Yes;Version=2.1.0", upgrade.IsNewUpgradeAvailableEx("SampleAddIn", "1.0.0"))
+                   Assert.Equal("http://localhost:8080/Downloads/SampleAddIn-Setup.msi", upgrade.UpgradeLocation("SampleAddIn", "16.0"))
+               End Sub)
     End Sub
 
     <Fact>
     Public Sub AVersionThatIsNotOlderHasNoUpgrade()
-        Dim upgrade As New CUpgrade
-        Assert.Equal("No", upgrade.IsUpgradeAvailable("SampleAddIn", "2.1.0"))
-        Assert.Equal("UpgradeAvailable=No", upgrade.IsNewUpgradeAvailableEx("SampleAddIn", "3.0.0"))
-        Assert.Equal("", upgrade.UpgradeLocation("UnknownAddIn", "16.0"))
+        Ui.Run(Sub()
+                   Dim upgrade As New CUpgrade
+                   Assert.Equal("No", upgrade.IsUpgradeAvailable("SampleAddIn", "2.1.0"))
+                   Assert.Equal("UpgradeAvailable=No", upgrade.IsNewUpgradeAvailableEx("SampleAddIn", "3.0.0"))
+                   Assert.Equal("", upgrade.UpgradeLocation("UnknownAddIn", "16.0"))
+               End Sub)
     End Sub
 
     <Fact>
     Public Sub AnUpgradeThatFailedBeforeIsNotOfferedAgain()
-        Dim failures As New CUpgradeFailures
-        failures.Add("OtherAddIn:1.0.0")
-        Assert.True(New CUpgradeFailures().UpgradeFailed("OtherAddIn:1.0.0"))
-        Assert.False(New CUpgradeFailures().UpgradeFailed("OtherAddIn:1.0.1"))
-        Assert.Equal("No", New CUpgrade().IsUpgradeAvailable("OtherAddIn", "0.9.0"))
-        Assert.Equal("1.0.0", New CUpgrade().IsUpgradeAvailable("OtherAddIn", "0.9.0", True))
+        Ui.Run(Sub()
+                   Dim failures As New CUpgradeFailures
+                   failures.Add("OtherAddIn:1.0.0")
+                   Assert.True(New CUpgradeFailures().UpgradeFailed("OtherAddIn:1.0.0"))
+                   Assert.False(New CUpgradeFailures().UpgradeFailed("OtherAddIn:1.0.1"))
+                   Assert.Equal("No", New CUpgrade().IsUpgradeAvailable("OtherAddIn", "0.9.0"))
+                   Assert.Equal("1.0.0", New CUpgrade().IsUpgradeAvailable("OtherAddIn", "0.9.0", True))
+               End Sub)
     End Sub
 
     <Fact>
