@@ -66,6 +66,8 @@ Namespace Microsoft.Net.BITS
         Public Event Completed(sender As Object, e As BackgroundCopyJobEventArgs)
         Public Event [Error](sender As Object, e As ErrorEventArgs)
 
+        Private ReadOnly m_finished As New HashSet(Of String)
+
         ' The events are raised on the thread that called Resume when it has a message loop.
         Private m_context As SynchronizationContext
 
@@ -100,6 +102,7 @@ Namespace Microsoft.Net.BITS
                                 n = input.Read(buffer, 0, buffer.Length)
                             Loop
                         End Using
+                        If State = BackgroundCopyJobState.Transferring Then m_finished.Add(f.Value)
                     End Using
                 Catch ex As Exception
                     If failure Is Nothing Then failure = ex
@@ -120,16 +123,10 @@ Namespace Microsoft.Net.BITS
         End Sub
 
         Public Sub Cancel()
-            Dim unfinished = State <> BackgroundCopyJobState.Transferred And State <> BackgroundCopyJobState.Acknowledged
             State = BackgroundCopyJobState.Cancelled
-            If unfinished Then
-                For Each f In Files.Files
-                    Try
-                        File.Delete(f.Value)
-                    Catch
-                    End Try
-                Next
-            End If
+            For Each f In Files.Files
+                If Not m_finished.Contains(f.Value) AndAlso File.Exists(f.Value) Then File.Delete(f.Value)
+            Next
         End Sub
     End Class
 End Namespace

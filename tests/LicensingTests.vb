@@ -53,11 +53,15 @@ Public Class LicensingTests
     <Fact>
     Public Sub TheTrialFormLoadsItsStringsAndDays()
         Dim form = NewTrialForm(New RecordingEngine)
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
         Dim messages = Ui.Run(Sub() form.ShowDialog(), form, Sub() form.Close())
+        Threading.Thread.CurrentThread.CurrentCulture = culture
         Assert.Equal("Trial Mode Detected - Sample Add-In", form.Text)
         Assert.Equal("You have", form.lblDaysLeft1.Text)
         Assert.Equal("0", form.lblDaysLeft.Text)
-        Assert.StartsWith("Our add-ins for Outlook are not free.", form.lblTrialMode.Text)
+        ' In en-US the notice names the add-in.
+        Assert.StartsWith("Sample Add-In for Outlook is not free.  It is offered as a trial", form.lblTrialMode.Text)
         ' Closing at 0 days in trial mode tells that the trial has expired.
         Assert.Contains("Your trial has expired.  Please buy the add-in to keep using it.", messages)
     End Sub
