@@ -7,5 +7,5 @@ dotnet build SolmeMex.slnx -nologo -v quiet
 mono bin/LicensingService.exe 8080 > bin/LicensingService.log 2>&1 &
 service=$!
 trap 'kill $service' EXIT
-sleep 1
+for i in $(seq 50); do (echo > /dev/tcp/localhost/8080) 2> /dev/null && break; sleep 0.2; done
 timeout 1200 xvfb-run -a mono bin/xunit.console.exe bin/SolmeMex.Tests.dll -noappdomain -parallel none
