@@ -51,6 +51,63 @@ Public Class LicensingTests
     End Sub
 
     <Fact>
+    Public Sub WithoutTheServiceANewAddInIsOfferedManualTrialActivation()
+        Const offline As String = "OfflineAddIn"
+        ' IsWebServiceAvailable's cached answer is "not available" for this test only.
+        Dim moduleType = GetType(CActivation).Assembly.GetType("SolmeMex.GlobalModule")
+        Dim fields = {"m_webServiceAvailable", "m_webServiceAvailableInitialized"}.Select(Function(name) moduleType.GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)).ToArray()
+        Dim saved = fields.Select(Function(f) f.GetValue(Nothing)).ToArray()
+        fields(0).SetValue(Nothing, False)
+        fields(1).SetValue(Nothing, True)
+        Dim offered As frmManualActivation = Nothing
+        Dim answer As Action(Of frmManualActivation) = Nothing
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog = Application.OpenForms.OfType(Of frmManualActivation)().FirstOrDefault(Function(f) f.Visible)
+                                   If dialog IsNot Nothing AndAlso offered Is Nothing Then
+                                       offered = dialog
+                                       answer(dialog)
+                                   End If
+                               End Sub
+        timer.Start()
+        Try
+            ' A code typed and OK is stored where StartTrial reads it; a code that is no license
+            ' ends in StartTrial's error box, and the add-in stays in trial mode with no days.
+            Ui.ForgetSetting(offline, "ETAC")
+            Dim activation As CActivation = Nothing
+            Dim title As String = Nothing, code As String = Nothing, fingerprint As String = Nothing
+            answer = Sub(dialog)
+                         title = dialog.Text
+                         code = dialog.txtKey.Text
+                         dialog.txtLicense.Text = "NOT-A-LICENSE"
+                         dialog.cmdOk.PerformClick()
+                     End Sub
+            Dim messages = Ui.Run(Sub()
+                                      activation = New CActivation(offline, 2)
+                                      fingerprint = New CKey().GetClientUniqueId(2)
+                                  End Sub)
+            Assert.Equal("OfflineAddIn - Manual Activation", title)
+            Assert.Equal(fingerprint, code)
+            Assert.Equal("NOT-A-LICENSE", GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), offline, "ETAC"))
+            Assert.Contains(messages, Function(m) m.StartsWith("Error occurred at line 10."))
+            Assert.True(activation.IsInTrialMode())
+            Assert.Equal(0, activation.DaysLeftInTrial())
+
+            ' Cancel stores nothing.
+            Ui.ForgetSetting(offline, "ETAC")
+            offered = Nothing
+            answer = Sub(dialog) dialog.cmdCancel.PerformClick()
+            Ui.Run(Sub() activation = New CActivation(offline, 2))
+            Assert.NotNull(offered)
+            Assert.Equal("none", GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), offline, "ETAC", "none"))
+        Finally
+            timer.Dispose()
+            fields(0).SetValue(Nothing, saved(0))
+            fields(1).SetValue(Nothing, saved(1))
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheTrialFormLoadsItsStringsAndDays()
         Dim form = NewTrialForm(New RecordingEngine)
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture

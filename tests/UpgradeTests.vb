@@ -54,23 +54,32 @@ Public Class UpgradeTests
     Public Sub ADownloadJobShowsProgressToCompletion()
         Dim target = IO.Path.Combine(IO.Path.GetTempPath(), "SolmeMex-download.msi")
         IO.File.Delete(target)
-        Dim job = Microsoft.Net.BITS.BackgroundCopyManager.CreateJob("SampleAddIn-Setup.msi")
-        job.Files.Add("http://localhost:8080/Downloads/SampleAddIn-Setup.msi", target)
-        Dim form As New frmDownloadProgress With {.DownloadJob = job, .DownloadLocation = target, .Engine = New RecordingEngine}
         Dim label As String = Nothing
-        Dim timer As New Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   If form.btnInstall.Enabled Then
-                                       label = form.lblDownloadProgress.Text
-                                       form.Close()
-                                   End If
-                               End Sub
-        timer.Start()
-        Ui.Run(Sub() form.ShowDialog())
-        timer.Dispose()
+        Dim form = ShowDownload("http://localhost:8080/Downloads/SampleAddIn-Setup.msi", target, New RecordingEngine,
+                                Sub(ended)
+                                    label = ended.lblDownloadProgress.Text
+                                    ended.Close()
+                                End Sub)
         Assert.Equal("Download complete.  Click Install to continue...", label)
         Assert.Equal(form.ProgressBar1.Maximum, form.ProgressBar1.Value)
         Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Downloads", "SampleAddIn-Setup.msi")), IO.File.ReadAllBytes(target))
+    End Sub
+
+    <Fact>
+    Public Sub AFailedDownloadGivesTheReasonAndInstallTurnsIntoExit()
+        Dim engine As New RecordingEngine
+        Dim label As String = Nothing, button As String = Nothing
+        Dim form = ShowDownload("http://localhost:8080/Downloads/NoSuchFile.msi", IO.Path.Combine(IO.Path.GetTempPath(), "NoSuchFile.msi"), engine,
+                                Sub(ended)
+                                    label = ended.lblDownloadProgress.Text
+                                    button = ended.btnInstall.Text
+                                    ended.btnInstall.PerformClick()
+                                End Sub)
+        Assert.Equal("Error occurred while downloading: The remote server returned an error: (404) Not Found.", label)
+        Assert.Equal("E&xit", button)
+        ' Exit closes the form without starting the installer; the job is cancelled.
+        Assert.Empty(engine.Sent)
+        Assert.Equal(Microsoft.Net.BITS.BackgroundCopyJobState.Cancelled, form.DownloadJob.State)
     End Sub
 
     <Fact>
@@ -84,4 +93,25 @@ Public Class UpgradeTests
         ' The only box is the one that asks to install; a failed start would show more.
         Assert.StartsWith("A new version of the add-in has been downloaded", Assert.Single(messages))
     End Sub
+
+    ''' <summary>
+    ''' Shows a BITS job that downloads url to target in frmDownloadProgress, as the example does;
+    ''' ended runs on the form once its Install button is enabled.
+    ''' </summary>
+    Private Shared Function ShowDownload(url As String, target As String, engine As RecordingEngine, ended As Action(Of frmDownloadProgress)) As frmDownloadProgress
+        Dim job = Microsoft.Net.BITS.BackgroundCopyManager.CreateJob(IO.Path.GetFileName(target))
+        job.Files.Add(url, target)
+        Dim form As New frmDownloadProgress With {.DownloadJob = job, .DownloadLocation = target, .Engine = engine}
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   If form.btnInstall.Enabled Then
+                                       timer.Stop()
+                                       ended(form)
+                                   End If
+                               End Sub
+        timer.Start()
+        Ui.Run(Sub() form.ShowDialog())
+        timer.Dispose()
+        Return form
+    End Function
 End Class
