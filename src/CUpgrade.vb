@@ -116,7 +116,7 @@ EH:
         Dim job As BackgroundCopyJob = BackgroundCopyManager.CreateJob("Elneto Software - " & addinFileName)
         'Must download add-in before Installer or Installer could terminate in the middle of downloading/running.
         'Download Installer
-        job.Files.Add("https://downloads.vendor.example/Downloads/AddIns/Utils/UpgradeInstaller.exe", myDownloadFolder & "UpgradeInstaller.exe")
+        job.Files.Add(My.MySettings.Default.UpgradeInstallerUrl, myDownloadFolder & "UpgradeInstaller.exe")
         'Download the new Add-in
         job.Files.Add(addInURL, myDownloadFolder & addinFileName)
         job.Description = "Updating:" & addinFileName
@@ -124,7 +124,9 @@ EH:
         Dim JobComplete As Boolean = False
         Do While Not JobComplete
             Select Case job.State
-                Case BackgroundCopyJobState.Error, BackgroundCopyJobState.Transferred
+                Case BackgroundCopyJobState.Error
+                    job.Cancel()
+                Case BackgroundCopyJobState.Transferred
                     job.Complete()
                 Case BackgroundCopyJobState.Acknowledged, BackgroundCopyJobState.Cancelled
                     JobComplete = True
@@ -132,6 +134,7 @@ EH:
                     System.Threading.Thread.Sleep(200)
             End Select
         Loop
+        If job.State = BackgroundCopyJobState.Cancelled Then Throw New IOException("The download did not complete.")
         'While the installer is running any activity to Outlook will cause a crash
         'Send a message to Outlook to cause it to exit and notify the user to close Outlook
 
@@ -155,7 +158,7 @@ EH:
         Dim qts As String = Chr(34)
         On Error GoTo EH
         ExecuteInstaller = False
-        Dim installerLocation As String = My.Application.Info.DirectoryPath & System.IO.Path.DirectorySeparatorChar & "UpgradeInstaller.exe"
+        Dim installerLocation As String = YSUtil_GetAppDataFolder() & "UpgradeInstaller.exe"
         WriteToLog("ExecuteInstaller", "Starting '" & installerLocation & " " & myDownloadLocation)
         Dim commandline As String = qts & myDownloadLocation & qts
         If (ProcessStart(installerLocation, commandline, False, True)) Then

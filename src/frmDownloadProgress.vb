@@ -194,6 +194,7 @@ ErrorHandler:
 
         Dim pProcess As Process
         pProcess = System.Diagnostics.Process.Start(installerLocation, """" & myDownloadLocation & """")
+        If pProcess IsNot Nothing Then pProcess.Dispose()
         ExecuteInstaller = True
         Exit Function
 

@@ -3,6 +3,8 @@
 Public Class UpgradeTests
     Public Sub New()
         Ui.ForgetSetting("SelleVik", "UpgradeFailures")
+        ' The installer is served by the licensing-service stand-in.
+        Global.SolmeMex.My.MySettings.Default("UpgradeInstallerUrl") = "http://localhost:8080/Downloads/UpgradeInstaller.exe"
     End Sub
 
     <Fact>
@@ -85,13 +87,23 @@ Public Class UpgradeTests
     <Fact>
     Public Sub InstallUpdateDownloadsTheAddInAndStartsTheInstaller()
         Dim engine As New RecordingEngine
-        Dim addIn = ElnetoShared.CYSUtil.YSUtil_GetAppDataFolder() & "SampleAddIn-Setup.msi"
-        IO.File.Delete(addIn)
+        Dim folder = ElnetoShared.CYSUtil.YSUtil_GetAppDataFolder()
+        IO.File.Delete(folder & "SampleAddIn-Setup.msi")
+        IO.File.Delete(folder & "UpgradeInstaller.exe")
         Dim messages = Ui.Run(Sub() Call New CUpgrade().InstallUpdate(engine, "http://localhost:8080/Downloads/SampleAddIn-Setup.msi"))
-        Assert.True(IO.File.Exists(addIn))
+        Assert.True(IO.File.Exists(folder & "SampleAddIn-Setup.msi"))
         Assert.Equal("OutlookCommand: 8engine; ExitOutlook", Assert.Single(engine.Sent))
         ' The only box is the one that asks to install; a failed start would show more.
         Assert.StartsWith("A new version of the add-in has been downloaded", Assert.Single(messages))
+        ' The installer that runs is the one just downloaded beside the add-in.
+        Dim started = IO.File.ReadAllLines(folder & "log.txt").Last(Function(line) line.Contains("CUpgrade.ExecuteInstaller"))
+        Assert.EndsWith("Starting '" & folder & "UpgradeInstaller.exe " & folder & "SampleAddIn-Setup.msi", started)
+
+        ' A download that fails is reported, and nothing is installed.
+        engine.Sent.Clear()
+        messages = Ui.Run(Sub() Call New CUpgrade().InstallUpdate(engine, "http://localhost:8080/Downloads/NoSuchFile.msi"))
+        Assert.Equal("Error occurred processing http://localhost:8080/Downloads/NoSuchFile.msi.  Reason: The download did not complete.", Assert.Single(messages))
+        Assert.Empty(engine.Sent)
     End Sub
 
     ''' <summary>

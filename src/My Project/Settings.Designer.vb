@@ -27,5 +27,15 @@ Namespace My
                 Return CType(Me("SolmeMex_SelleVik_Service_Service"), String)
             End Get
         End Property
+
+        ' Where InstallUpdate downloads the installer from; a host's config file may point it elsewhere.
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("https://downloads.vendor.example/Downloads/AddIns/Utils/UpgradeInstaller.exe")>
+        Public ReadOnly Property UpgradeInstallerUrl() As String
+            Get
+                Return CType(Me("UpgradeInstallerUrl"), String)
+            End Get
+        End Property
     End Class
 End Namespace
