@@ -172,7 +172,7 @@ ErrorHandler:
         If btnInstall.Text <> "E&xit" Then
             If ExecuteInstaller(m_downloadLocation) = True Then
                 WriteToLog("btnInstall_Click", "Outlook is restarting...")
-                m_broadcast.SendToChannel("OutlookCommand", "8ExitOutlook")
+                m_broadcast.SendToChannel("OutlookCommand", m_commandOutlookSendMessageToModule & "ExitOutlook")
             Else
                 MsgBox("Error: The installer could not start " & m_downloadLocation & ".  It will have to be started manually.",, "Elneto Software Installer")
             End If

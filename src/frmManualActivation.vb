@@ -139,7 +139,7 @@ Public Class frmManualActivation
         m_broadcast.SendToChannel(
             ElnetoShared.ApplicationConstants.BROADCASTCHANNEL,
             ElnetoShared.ApplicationConstants.Commands.DISPLAYAPPOINTMENTMESSAGE & "; " &
-                    "9" & ";" & toEMail & ";" & subject & ";" & body
+                    m_commandOutlookSendEmail & ";" & toEMail & ";" & subject & ";" & body
             )
 
         MsgBox("Press Send.  Once you receive the reply email, simply paste the license into this window.", MsgBoxStyle.OkOnly, "Elneto Software Activation")

@@ -257,7 +257,7 @@ ErrHandler:
 
         ' The command text is "9", then bExpress as text, then recipient, subject and body joined
         ' by "; ". For example: "9True; <to>; <subject>; <body>".
-        engine.SendToChannel("OutlookCommand", "9" & bExpress.ToString & "; " & strTo & "; " & strSubject & "; " & strBody)
+        engine.SendToChannel("OutlookCommand", m_commandOutlookSendEmail & bExpress.ToString & "; " & strTo & "; " & strSubject & "; " & strBody)
 
         strTitle = YSUtil_GetHelpForControl(m_langStrings, CStr(204))
         strMessage = YSUtil_GetHelpForControl(m_langStrings, CStr(205))
