@@ -134,12 +134,12 @@ ErrorHandler:
         exinner = e.GetException.InnerException
 
         If exinner Is Nothing = False Then
-            WriteToLog("Error", "Error occurred.  Exception: " & e.GetException.Message.ToString)
-            WriteToLog("Error", "Error occurred.  InnerException: " & exinner.Message.ToString)
-            lblDownloadProgress.Text = "Error occurred during download.  Reason: " & e.GetException.Message.ToString & " (" & exinner.Message.ToString & ")"
+            WriteToLog("Error", "Error occurred.  Exception: " & e.GetException.Message)
+            WriteToLog("Error", "Error occurred.  InnerException: " & exinner.Message)
+            lblDownloadProgress.Text = "Error occurred during download.  Reason: " & e.GetException.Message & " (" & exinner.Message & ")"
         Else
-            WriteToLog("Error", "Error occurred.  Exception: " & e.GetException.Message.ToString)
-            lblDownloadProgress.Text = "Error occurred while downloading: " & e.GetException.Message.ToString
+            WriteToLog("Error", "Error occurred.  Exception: " & e.GetException.Message)
+            lblDownloadProgress.Text = "Error occurred while downloading: " & e.GetException.Message
         End If
         dataErrorCode = 8
 

@@ -159,7 +159,7 @@ err_handler:
 
             ' Cancel opens nothing and leaves the dialog as it was.
             If response = MsgBoxResult.Ok Then
-                result = ShellExecute(CInt(Me.Handle.ToInt32), "OPEN", "https://www.activation.example/Outlook/ManualActivations/TrialActivation.aspx", "", "", 0)
+                result = ShellExecute(Me.Handle.ToInt32, "OPEN", "https://www.activation.example/Outlook/ManualActivations/TrialActivation.aspx", "", "", 0)
 
             Else
                 ' take no action
@@ -168,7 +168,7 @@ err_handler:
             response = MsgBox("You will now be taken to the Elneto Software web site.  Once you get your license from the website paste it here.", MsgBoxStyle.OkCancel, "Elneto Software Activations")
 
             If response = MsgBoxResult.Ok Then
-                result = ShellExecute(CInt(Me.Handle.ToInt32), "OPEN", "https://www.activation.example/Outlook/ManualActivations/OrderActivation.aspx", "", "", 0)
+                result = ShellExecute(Me.Handle.ToInt32, "OPEN", "https://www.activation.example/Outlook/ManualActivations/OrderActivation.aspx", "", "", 0)
             Else
                 ' take no action
             End If

@@ -160,7 +160,7 @@ ErrHandler:
         Dim vbOpen As String
 
         ' Cancel leaves the dialog open and opens nothing.
-        vbStyle = MsgBox(YSUtil_GetHelpForControl(m_langStrings, CStr(183)), MsgBoxStyle.OkCancel, m_friendlyName)
+        vbStyle = MsgBox(YSUtil_GetHelpForControl(m_langStrings, "183"), MsgBoxStyle.OkCancel, m_friendlyName)
         If (vbStyle = MsgBoxResult.Ok) Then
 
             URLSite = Me.ObtainProductURL(m_addInId)
@@ -213,16 +213,16 @@ ErrHandler:
 
 
     Private Sub SetControlsWithLocalStrings()
-        frameAddIn.Text = YSUtil_GetHelpForControl(m_langStrings, CStr(177))
-        lblTrialMode.Text = YSUtil_GetHelpForControl(m_langStrings, CStr(178))
-        cmdReadyToBuy.Text = YSUtil_GetHelpForControl(m_langStrings, CStr(179))
-        cmdBoughtIt.Text = YSUtil_GetHelpForControl(m_langStrings, CStr(180))
-        cmdContinueTrial.Text = YSUtil_GetHelpForControl(m_langStrings, CStr(181))
+        frameAddIn.Text = YSUtil_GetHelpForControl(m_langStrings, "177")
+        lblTrialMode.Text = YSUtil_GetHelpForControl(m_langStrings, "178")
+        cmdReadyToBuy.Text = YSUtil_GetHelpForControl(m_langStrings, "179")
+        cmdBoughtIt.Text = YSUtil_GetHelpForControl(m_langStrings, "180")
+        cmdContinueTrial.Text = YSUtil_GetHelpForControl(m_langStrings, "181")
         ' The title joins the localized caption and friendlyName, so friendlyName must be set
         ' before Load.
-        Me.Text = YSUtil_GetHelpForControl(m_langStrings, CStr(182)) & " - " & m_friendlyName
-        lblDaysLeft1.Text = YSUtil_GetHelpForControl(m_langStrings, CStr(162))
-        lblDaysLeft2.Text = YSUtil_GetHelpForControl(m_langStrings, CStr(163))
+        Me.Text = YSUtil_GetHelpForControl(m_langStrings, "182") & " - " & m_friendlyName
+        lblDaysLeft1.Text = YSUtil_GetHelpForControl(m_langStrings, "162")
+        lblDaysLeft2.Text = YSUtil_GetHelpForControl(m_langStrings, "163")
 
     End Sub
     Private Sub SendTrialEmail(ByVal engine As IXDBroadcaster)
@@ -247,20 +247,20 @@ ErrHandler:
         sOutlookVer = GetSetting(YSUtil_GetAppTitle, "SelleVik", "OutlookVersion", "Unspecified")
 
         strTo = "Trials@vendor.example"
-        strSubject = YSUtil_GetHelpForControl(m_langStrings, CStr(206)) & ": " & m_friendlyName
+        strSubject = YSUtil_GetHelpForControl(m_langStrings, "206") & ": " & m_friendlyName
         strBody = "Outlook Version: " & sOutlookVer & vbCrLf & "Windows Version: " & My.Computer.Info.OSFullName & vbCrLf & _
            "Culture: " & My.Computer.Info.InstalledUICulture.EnglishName & vbCrLf & _
                      "Add-In: " & m_friendlyName
 
-        strBody = strBody & vbCrLf & vbCrLf & YSUtil_GetHelpForControl(m_langStrings, CStr(207))
+        strBody = strBody & vbCrLf & vbCrLf & YSUtil_GetHelpForControl(m_langStrings, "207")
         bExpress = True
 
         ' The command text is "9", then bExpress as text, then recipient, subject and body joined
         ' by "; ". For example: "9True; <to>; <subject>; <body>".
         engine.SendToChannel("OutlookCommand", m_commandOutlookSendEmail & bExpress.ToString & "; " & strTo & "; " & strSubject & "; " & strBody)
 
-        strTitle = YSUtil_GetHelpForControl(m_langStrings, CStr(204))
-        strMessage = YSUtil_GetHelpForControl(m_langStrings, CStr(205))
+        strTitle = YSUtil_GetHelpForControl(m_langStrings, "204")
+        strMessage = YSUtil_GetHelpForControl(m_langStrings, "205")
         MsgBox(strMessage, MsgBoxStyle.OkOnly, strTitle)
         Exit Sub
 ErrHandler:
