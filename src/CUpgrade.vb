@@ -86,7 +86,6 @@ EH:
 
     Public Function UpgradeLocation(addInName As String, engineMajorMinorVersion As String) As String
         On Error GoTo EH
-        Dim majorMinor As String = engineMajorMinorVersion
         Dim addinSearch As String = addInName
         If IntPtr.Size = 8 Then
             addinSearch = addInName & "-64bit"
@@ -94,7 +93,7 @@ EH:
             addinSearch = addInName & "-32bit"
         End If
         addinSearch = addinSearch & "-" & Globalization.CultureInfo.CurrentCulture.IetfLanguageTag
-        addinSearch = addinSearch & "-" & majorMinor
+        addinSearch = addinSearch & "-" & engineMajorMinorVersion
         UpgradeLocation = ""
         Dim c = New Service
         WriteToLog("UpgradeLocation", "Looking up upgrade location for: " & addinSearch)
@@ -172,7 +171,6 @@ EH:
     Private Function ProcessStart(ByRef fn As String, ByRef commandline As String, ByRef Hidden As Boolean, Wait As Boolean) As Boolean
         Dim PathOnly As String = String.Empty
         Dim PathName As String = String.Empty
-        Dim QTS As String = Chr(34)
         Dim P As New Process
 
         Call PathParsing(fn, PathOnly, PathName)

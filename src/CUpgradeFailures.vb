@@ -11,9 +11,6 @@ Public Class CUpgradeFailures
 		f = GetSetting(YSUtil_GetAppTitle, m_section, "UpgradeFailures", "")
 		m_list = New Collection(Of Object)
 		If f <> "" Then
-			Dim k As New CKeywords
-			k.KeywordListDelimiter = ";"
-			k.KeywordList = f
 			For Each item As String In Split(f, ";")
 				If item <> "" Then m_list.Add(item)
 			Next

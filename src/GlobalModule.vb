@@ -14,10 +14,6 @@ Public Module GlobalModule
     Public Property LicensedAddins As List(Of String)
 
     Function IsWebServiceAvailable() As Boolean
-        Dim errorString As String
-        Dim responseString As String
-        Dim response As MsgBoxResult
-
         Dim LineNumber As Integer = 2
 
         IsWebServiceAvailable = False

@@ -70,10 +70,7 @@ Public Class frmDownloadProgress
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         On Error GoTo ErrorHandler
-        Dim v As Integer
-        v = CInt((m_downloadJob.Progress.BytesTransferred / m_downloadJob.Progress.BytesTotal) * 100)
-
-        ProgressBar1.Value = v
+        ProgressBar1.Value = CInt((m_downloadJob.Progress.BytesTransferred / m_downloadJob.Progress.BytesTotal) * 100)
         ProgressBar1.Refresh()
         System.Windows.Forms.Application.DoEvents()
 

@@ -156,17 +156,13 @@ ErrHandler:
         Dim response As Integer
         Dim vbStyle As MsgBoxResult
         Dim URLSite As String
-        Dim hwnd As Integer
-        Dim vbOpen As String
 
         ' Cancel leaves the dialog open and opens nothing.
         vbStyle = MsgBox(YSUtil_GetHelpForControl(m_langStrings, "183"), MsgBoxStyle.OkCancel, m_friendlyName)
         If (vbStyle = MsgBoxResult.Ok) Then
 
             URLSite = Me.ObtainProductURL(m_addInId)
-            hwnd = Me.Handle.ToInt32()
-            vbOpen = "OPEN"
-            response = ShellExecute(hwnd, vbOpen, URLSite, "", "", 0)
+            response = ShellExecute(Me.Handle.ToInt32(), "OPEN", URLSite, "", "", 0)
         End If
 
         Exit Sub

@@ -57,17 +57,6 @@ Namespace ElnetoShared
         End Sub
     End Class
 
-    Public Class CKeywords
-        Private m_keywords As New List(Of String)
-        Public Property KeywordListDelimiter As String = ","
-
-        Public WriteOnly Property KeywordList As String
-            Set(value As String)
-                m_keywords = New List(Of String)(value.Split(New String() {KeywordListDelimiter}, StringSplitOptions.RemoveEmptyEntries))
-            End Set
-        End Property
-    End Class
-
     Public Class CRegistry
         Private m_key As Microsoft.Win32.RegistryKey
 
