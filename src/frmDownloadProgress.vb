@@ -112,7 +112,7 @@ ErrorHandler:
 
     Private Sub m_downloadJob_Error(ByVal sender As Object, ByVal e As System.IO.ErrorEventArgs) Handles m_downloadJob.Error
         On Error GoTo ErrorHandler
-        Dim dataErrorCode As Long = 2
+        Dim lineNumber As Long = 2
         Timer1.Stop()
 
         ' Delete the job.
@@ -120,12 +120,12 @@ ErrorHandler:
 
         WriteToLog("Error", "Error downloading to: " & m_downloadLocation)
 
-        dataErrorCode = 4
+        lineNumber = 4
         ' Change the buttons.
         btnCancel.Enabled = False
         btnInstall.Enabled = True
         btnInstall.Text = "E&xit"
-        dataErrorCode = 6
+        lineNumber = 6
 
         Dim exinner As System.Exception
         exinner = e.GetException.InnerException
@@ -138,13 +138,13 @@ ErrorHandler:
             WriteToLog("Error", "Error occurred.  Exception: " & e.GetException.Message)
             lblDownloadProgress.Text = "Error occurred while downloading: " & e.GetException.Message
         End If
-        dataErrorCode = 8
+        lineNumber = 8
 
         Me.Refresh()
         Exit Sub
 
 ErrorHandler:
-        Dim msg As String = String.Concat("Error occurred at line", dataErrorCode, ".  Reason: ", Err.Description)
+        Dim msg As String = String.Concat("Error occurred at line", lineNumber, ".  Reason: ", Err.Description)
         YSUtil_MsgBox(msg, MsgBoxResult.Ok, "SolmeMex.DownloadJob.Error")
     End Sub
 

@@ -106,7 +106,7 @@ ErrHandler:
 
     Private Function ObtainProductURL(ByVal addInId As Integer) As String
         On Error GoTo ErrHandler
-        Dim step_Renamed As Integer = 2
+        Dim lineNo As Integer = 2
         ' Default address. It is returned when the service is unavailable, replies empty, or
         ' raises an error.
         Dim url As String = "https://www.vendor.example/Email-Tools/shop"
@@ -118,23 +118,23 @@ ErrHandler:
 
         If (IsWebServiceAvailable()) Then
             sCurLanguage = CultureInfo.CurrentCulture.IetfLanguageTag
-            step_Renamed = 4
+            lineNo = 4
             objService = New SelleVik.Service.Service()
 
             ' Either use the system proxy, or route through a proxy built from the service's own
             ' URL. Both get the current user's credentials.
             If (UseSystemProxy()) Then
-                step_Renamed = 602
+                lineNo = 602
                 webProxy = Net.WebRequest.GetSystemWebProxy()
             Else
-                step_Renamed = 603
+                lineNo = 603
                 webProxy = New Net.WebProxy(objService.Url)
             End If
-            step_Renamed = 604
+            lineNo = 604
             webProxy.Credentials = Net.CredentialCache.DefaultCredentials
             objService.Proxy = webProxy
 
-            step_Renamed = 670
+            lineNo = 670
             strURL = objService.SendMessage("FetchURL", addInId.ToString, sCurLanguage)
             ' An empty reply from the service counts as "no specific page" and falls back to the
             ' default shop address.
@@ -154,12 +154,12 @@ ErrHandler:
 
         On Error GoTo ErrHandler
         Dim response As Integer
-        Dim vbStyle As MsgBoxResult
+        Dim msgResult As MsgBoxResult
         Dim URLSite As String
 
         ' Cancel leaves the dialog open and opens nothing.
-        vbStyle = MsgBox(YSUtil_GetHelpForControl(m_langStrings, "183"), MsgBoxStyle.OkCancel, m_friendlyName)
-        If (vbStyle = MsgBoxResult.Ok) Then
+        msgResult = MsgBox(YSUtil_GetHelpForControl(m_langStrings, "183"), MsgBoxStyle.OkCancel, m_friendlyName)
+        If (msgResult = MsgBoxResult.Ok) Then
 
             URLSite = Me.ObtainProductURL(m_addInId)
             response = ShellExecute(Me.Handle.ToInt32(), "OPEN", URLSite, "", "", 0)
